@@ -541,7 +541,7 @@ Public Class WADISDropDown
     If lMin < 0 Then lMin = 0
     Dim lMaxiL As Integer = Math.Min(Me.oRTF.SelectionStart + 30 - lMin, Me.oRTF.Text.Length - 1 - lMin)
 
-    If lMaxiL <= lMin Then
+    If lMaxiL <= 0 Then
       Me.State_Init()
       Exit Sub
     End If
