@@ -171,6 +171,7 @@ Partial Public Class WADRTFISEditor
 
 
     Friend Sub rtfeditor_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles Me.KeyDown
+        ShowState()
 
         ' Reset on every key so a flag left over from an earlier key cannot skip the
         ' shortcuts.
