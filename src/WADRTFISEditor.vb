@@ -408,6 +408,7 @@ EXIT_SUB:
             txtIS.Tab()
             mAutocompletePopupKeyHandled = True
             e.Handled = True
+            e.SuppressKeyPress = True
             Exit Sub
         ElseIf (wadconst.GlobalConst.KeyShortCuts.cTab.isKey(e)) AndAlso mAutoPopUpWasUsed Then
             txtIS.Tab()
@@ -424,6 +425,7 @@ EXIT_SUB:
             txtIS.Tab()
             mAutocompletePopupKeyHandled = True
             e.Handled = True
+            e.SuppressKeyPress = True
             Exit Sub
         Else
             Exit Sub

@@ -101,9 +101,14 @@ Public Class DropDownTests
                            f.Keys.SimulKeyPress(Keys.Down)
                            f.Keys.SimulKeyPress(Keys.Down)
                            If lAccept = Keys.None Then
-                               GetType(Control).GetMethod("OnMouseDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(f.DropDown, {New MouseEventArgs(MouseButtons.Left, 2, 5, f.DropDown.GetItemRectangle(1).Y + 5, 0)})
+                               Invoke(f.DropDown, "OnMouseDown", New MouseEventArgs(MouseButtons.Left, 2, 5, f.DropDown.GetItemRectangle(1).Y + 5, 0))
                            Else
-                               f.Keys.SimulKeyPress(lAccept)
+                               ' Raised as the control raises them: the accept key must not be typed too.
+                               Dim lDown As New KeyEventArgs(lAccept)
+                               Invoke(f.Editor, "OnKeyDown", lDown)
+                               Dim lPress As New KeyPressEventArgs(ChrW(lAccept))
+                               If Not lDown.SuppressKeyPress Then Invoke(f.Editor, "OnKeyPress", lPress)
+                               Assert.True(lDown.SuppressKeyPress OrElse lPress.Handled)
                            End If
                            Assert.Equal("value=""false", f.Editor.Text)
                        End Using

@@ -80,7 +80,7 @@ Public Class InsertTests
                    Using f As New EditorForm()
                        f.Editor.mdbgtxtEvents = New com.sap.bi.et.wad.ui.Forms.TextBox
                        f.Editor.mdbgtxtState = New com.sap.bi.et.wad.ui.Forms.TextBox
-                       GetType(Control).GetMethod("OnKeyPress", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(f.Editor, {New KeyPressEventArgs("<"c)})
+                       Invoke(f.Editor, "OnKeyPress", New KeyPressEventArgs("<"c))
                        Assert.Equal("KP <:1", f.Editor.mdbgtxtEvents.Text)
                        f.Keys.SimulKeyPress(Keys.Right)
                        f.Type("<bi:")

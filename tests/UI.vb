@@ -50,6 +50,11 @@ Public Module UI
         WaitFor(Function() False, iMs)
     End Sub
 
+    ''' <summary>Calls a control's protected On… method, as the control does on a real event.</summary>
+    Public Sub Invoke(ByVal iControl As Control, ByVal iMethod As String, ByVal iArgs As EventArgs)
+        GetType(Control).GetMethod(iMethod, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(iControl, {iArgs})
+    End Sub
+
     ''' <summary>Runs iAction, closing each message box it opens; gives their captions.</summary>
     Public Function MessageBoxesOf(ByVal iAction As Action) As List(Of String)
         Dim lCaptions As New List(Of String)
