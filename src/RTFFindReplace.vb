@@ -34,6 +34,8 @@ Partial Public Class RTFFindReplace
         mFinder = iFinder
         'This call is required by the Windows Form Designer.
         InitializeComponent()
+
+        SetModeSearch()
         'Add any initialization after the InitializeComponent() call
 
 

@@ -380,7 +380,7 @@ Public Class RTFFinder
 
 				noReplacements += 1
 
-				mMatch = mRegEX.Match(RTF.Text, iCycle + 1)
+				mMatch = mRegEX.Match(RTF.Text, Math.Min(iCycle + 1, RTF.Text.Length))
 			End While
 			If noReplacements = 0 Then
 				RaiseEvent FindStateChanged(EnumFindState.NotFound, RTFFindReplace.WADText("F18", "No occurrences found"), Nothing)
