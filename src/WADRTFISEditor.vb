@@ -200,6 +200,8 @@ Partial Public Class WADRTFISEditor
         End If
         If wadconst.GlobalConst.KeyShortCuts.cOpenReplace.isKey(e) Then
             FROpenReplace()
+            ' Ctrl+H also comes as a Backspace character, which must not reach the text.
+            e.SuppressKeyPress = True
         End If
         If wadconst.GlobalConst.KeyShortCuts.cFindNext.isKey(e) Then
             FRSearch(False)
