@@ -55,6 +55,14 @@ Public Module UI
         GetType(Control).GetMethod(iMethod, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(iControl, {iArgs})
     End Sub
 
+    ''' <summary>Sends real mouse and keyboard input through xdotool, pumping while it runs.</summary>
+    Public Sub Xdotool(ByVal ParamArray iArgs() As Object)
+        Using lRun As Process = Process.Start(New ProcessStartInfo("xdotool", String.Join(" ", iArgs)) With {.UseShellExecute = False})
+            WaitFor(Function() lRun.HasExited, 5000)
+        End Using
+        Pump(100)
+    End Sub
+
     ''' <summary>Runs iAction, closing each message box it opens; gives their captions.</summary>
     Public Function MessageBoxesOf(ByVal iAction As Action) As List(Of String)
         Dim lCaptions As New List(Of String)
