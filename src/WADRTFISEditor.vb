@@ -65,6 +65,12 @@ Partial Public Class WADRTFISEditor
             e.Handled = True
             Exit Sub 'When confirming Intellisense by tab otherwise Not. Otherwise, confirming by Space does Visible=False, KeyEventArgs reaches RTF's KeyDown and gets dispatched to <Tab> handler
         End If
+        ' An Enter or Space that accepts a row arrives here while the host's value help is still
+        ' open, before KeyDown can suppress it.
+        If txtIS.Visible AndAlso (e.KeyChar = vbCr OrElse e.KeyChar = " ") Then
+            e.Handled = True
+            Exit Sub
+        End If
         ' Stops the space of Ctrl+Space from being typed, since KeyDown only marks it handled.
         If (e.KeyChar = " ") AndAlso ((Control.ModifierKeys And Keys.Control) = Keys.Control) Then
             e.Handled = True

@@ -36,6 +36,10 @@ Public Class InsertTests
         Dim lHandler As WADRTFISEditor.ProvideExtendedValueHelpEventHandler =
             Sub(iRTF, iArgs)
                 lURNs.Add(iArgs.URN)
+                ' The accepting Enter's character comes while the host's dialog is open.
+                Dim lPress As New KeyPressEventArgs(ChrW(13))
+                Invoke(CType(iRTF, Control), "OnKeyPress", lPress)
+                Assert.True(lPress.Handled)
                 iArgs.ResultValues = lAnswers.Dequeue()
                 iArgs.Result = If(lAnswers.Count = 0, DialogResult.Cancel, DialogResult.OK)
             End Sub
