@@ -5,18 +5,17 @@ Public Class TabTests
     Public Sub TabWalksTheFieldsOfATagByEachFieldFormat()
         UI.Run(Sub()
                    Using f As New EditorForm("x " & cTag & " y")
-                       Dim lDetail As New WADRTFTestEntryPoint(f.Editor)
                        f.Editor.SelectionStart = 3
                        For lField As Integer = 0 To 12
                            f.Keys.SimulKeyPress(Keys.Tab)
                            Dim lValue As Integer = f.Editor.Text.IndexOf("=""" & (lField + 1) & """") + 2
                            Assert.Equal(lValue, f.Editor.SelectionStart)
-                           Assert.StartsWith("RE#=" & lField & ";", lDetail.GetLastTabActionDetailString())
+                           Assert.StartsWith("RE#=" & lField & ";", f.Keys.GetLastTabActionDetailString())
                        Next
                        ' Past the fields the classes cover, Tab moves one character on.
                        f.Keys.SimulKeyPress(Keys.Tab)
                        Assert.Equal(f.Editor.Text.IndexOf("=""13""") + 3, f.Editor.SelectionStart)
-                       Assert.Equal("Inc by one", lDetail.GetLastTabActionDetailString())
+                       Assert.Equal("Inc by one", f.Keys.GetLastTabActionDetailString())
                    End Using
                End Sub)
     End Sub
