@@ -17,6 +17,8 @@ Partial Public Class RTFFindReplace
 
         MyBase.New()
 
+        ' The designer code raises handlers that write to mFinder, as in the constructor below.
+        mFinder = New RTFFinder(Nothing)
         'This call is required by the Windows Form Designer.
         InitializeComponent()
 

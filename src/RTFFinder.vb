@@ -13,8 +13,8 @@ Public Class RTFFinder
 	End Sub
 
 #Region "FindParameters"
-	Private mSearch As String
-	Private mReplace As String
+	Private mSearch As String = ""
+	Private mReplace As String = ""
 	Friend fNoUpdate As Boolean = False
 
 	Public mDirectionBackwards As Boolean = False
@@ -149,9 +149,8 @@ Public Class RTFFinder
 			mSearchRE = mSearch
 		Else
 			If mWordOnly Then
-				' The \W on each side belongs to the match, so the selection, the position and the
-				' removed text all include the neighbouring non-word characters.
-				mSearchRE = "\W" & Regex.Escape(mSearch).Trim & "\W"
+				' No word character may stand on either side; the start and end of the text count too.
+				mSearchRE = "(?<!\w)" & Regex.Escape(mSearch).Trim & "(?!\w)"
 			Else
 				mSearchRE = Regex.Escape(mSearch)
 			End If
@@ -226,7 +225,7 @@ Public Class RTFFinder
 
 	Private Sub CalcLine(ByVal iPos As Integer, ByVal iString As String, ByRef eLine As Integer, ByRef ePos As Integer)
 		Dim vP As Integer = 0
-		eLine = 0
+		eLine = 1
 		Do While iString.IndexOf(vbLf, vP) >= 0 AndAlso iString.IndexOf(vbLf, vP) < iPos
 			vP = iString.IndexOf(vbLf, vP) + 1
 			eLine += 1
@@ -346,7 +345,7 @@ Public Class RTFFinder
 		' starts at 14, after the inserted text.
 		mLastFoundFwd = mMatch.Index + vReplace.Length - 1
 		mLastFoundBwd = mMatch.Index
-		RTF.SelectionStart = mLastFoundFwd
+		RTF.SelectionStart = mMatch.Index
 		RTF.SelectionLength = vReplace.Length
 
 		FindNextCurrentDirection()
@@ -354,9 +353,9 @@ Public Class RTFFinder
 	End Sub
 
 	Public Sub ReplaceAll()
-		' ChecksOff is reset on both exit paths below.
-		RTF.ChecksOff = True
 		If Not mRegEX Is Nothing Then
+			' ChecksOff is reset on both exit paths below.
+			RTF.ChecksOff = True
 			Dim vOrgDirection As Boolean = DirectionBackwards
 			DirectionBackwards = False
 
@@ -372,15 +371,15 @@ Public Class RTFFinder
 				RTF.TextManip.Remove(mMatch.Index, mMatch.Length)
 				RTF.TextManip.Insert(mMatch.Index, vReplace)
 
-				' The next search begins after the inserted text, so replacement text is not
-				' searched again.
+				' The next search begins right after the inserted text, so replacement text is not
+				' searched again; after an empty match it begins one character on.
 				iCycle = mMatch.Index + vReplace.Length
 				mLastFoundFwd = mMatch.Index
 				mLastFoundBwd = mMatch.Index + vReplace.Length
 
 				noReplacements += 1
 
-				mMatch = mRegEX.Match(RTF.Text, Math.Min(iCycle + 1, RTF.Text.Length))
+				mMatch = mRegEX.Match(RTF.Text, Math.Min(iCycle + CInt(IIf(mMatch.Length = 0, 1, 0)), RTF.Text.Length))
 			End While
 			If noReplacements = 0 Then
 				RaiseEvent FindStateChanged(EnumFindState.NotFound, RTFFindReplace.WADText("F18", "No occurrences found"), Nothing)
@@ -405,7 +404,8 @@ Public Class RTFFinder
 		Dim vReplace As String
 		If mRegExReplace Then
 			Dim vS As String = RTF.Text
-			Dim vCS As String
+			' A replacement that cannot be built leaves the text as it is, so the match is kept.
+			Dim vCS As String = vS
 			Try
 				' This replaces only the first match at or after mMatch.Index, and runs over the
 				' whole text so the pattern sees the same surrounding text as the found match.

@@ -197,7 +197,8 @@ Public Class WADISDropDown
       lCompletedString = CType(CType(SelectedItem, DataRowView).Row, dtsIS.ISINSERTSRow).QUICKMATCH
     End If
 
-    Dim lMR As Regex = New Regex(lCompletedString)
+    ' The text after the cursor is matched by the row's QUICKMATCH, never by the completion.
+    Dim lMR As Regex = New Regex(CType(CType(SelectedItem, DataRowView).Row, dtsIS.ISINSERTSRow).QUICKMATCH)
     Dim lMatch As Match = lMR.Match(Me.oRTF.Text, Me.oRTF.SelectionStart)
     ' The match must begin at the cursor. Only then is the existing text treated as the thing
     ' being replaced.
@@ -240,7 +241,7 @@ Public Class WADISDropDown
 
   Private Sub Tab_Insert()
 
-    Tab_InsertSimple(Me.oCurrentPickString)
+    Tab_InsertSimple(Me.oCurrentPickString, Me.oCurrentPickString.Length)
 
   End Sub
 
@@ -257,8 +258,7 @@ Public Class WADISDropDown
     Me.oRTF.TextManip.Insert(SSelNewOffsetHead, theString)
     Dim SCurrentLogicOffset As Integer = Me.RemoveInsertOffset()
 
-    ' With the default offset of 0, the cursor lands at the start of the inserted text, not at its
-    ' end.
+    ' The cursor lands iCursorOffset characters into the inserted text.
     Me.oRTF.SelectionStart = SSelNewOffsetHead + iCursorOffset + SCurrentLogicOffset
 
     Me.oState = EnumDDStates.HIDDEN
@@ -630,10 +630,6 @@ Public Class WADISDropDown
   Protected oCurrentISINSERTRowFilter As String = ""
   Protected Overridable Sub State_ReFilter(Optional ByVal iDirectEventCall As Boolean = False)
 
-    'decrease screen flicker
-    Me.SuspendLayout()
-    Me.BeginUpdate()
-
     If Me.oRTF.SelectionStart - oCurrentStartPos - oCurrentPrefix.Length < 0 Then
       'CursorLeft Current Prefix, reset
 
@@ -654,6 +650,10 @@ Public Class WADISDropDown
       Me.mLastNonZeroFilterCursorPosition = Me.oRTF.SelectionStart
     End If
 
+    'decrease screen flicker
+    Me.SuspendLayout()
+    Me.BeginUpdate()
+
     ' The filter head runs from the end of the prefix to the cursor. For start 10, prefix length 2
     ' and cursor 15, this is Substring(12, 3).
     oCurrentFilterHeadString = Me.oRTF.Text.Substring(Me.oCurrentStartPos + Me.oCurrentPrefix.Length, Me.oRTF.SelectionStart - Me.oCurrentStartPos - Me.oCurrentPrefix.Length)
@@ -673,9 +673,9 @@ Public Class WADISDropDown
     dtvLIST.BeginInit()
     Me.oCurrentISINSERTRowFilter = "CAT = '" & oCurrentCAT & "'"
     If oCurrentFilterHeadString.Length > 0 Then
-      ' The characters * and ? would act as LIKE wildcards, so a filter that matches nothing is
-      ' used instead.
-      If oCurrentFilterHeadString.IndexOfAny(New Char() {"*"c, "?"c}) <> -1 Then
+      ' The characters * and % would act as LIKE wildcards, and [ and ] as its brackets, so a filter
+      ' that matches nothing is used instead, as for ?.
+      If oCurrentFilterHeadString.IndexOfAny(New Char() {"*"c, "?"c, "%"c, "["c, "]"c}) <> -1 Then
         'Filter string contains wildcards, use noresult
         Me.oCurrentISINSERTRowFilter += " AND FILTERSTRING LIKE 'ABCNOMATCH*'"
       Else
@@ -758,9 +758,9 @@ Public Class WADISDropDown
     Dim after As Char = " "c
     Dim cur As Integer = Me.oRTF.SelectionStart
     If cur > 0 Then previous = Me.oRTF.Text.Chars(cur - 1)
-    If cur < Me.oRTF.Text.Length - 1 Then after = Me.oRTF.Text.Chars(cur + 1)
+    If cur < Me.oRTF.Text.Length Then after = Me.oRTF.Text.Chars(cur)
 
-    ' The collapsed state is left only when the character before the cursor or the one at cur + 1
+    ' The collapsed state is left only when the character before the cursor or the one after it
     ' is a delimiter.
     If ("<>""'.'!" & vbCrLf).IndexOf(previous) >= 0 Or ("<>""'.'!" & vbCrLf).IndexOf(after) >= 0 Then
       Me.State_Reset_Collapsed()
@@ -820,9 +820,9 @@ Public Class WADISDropDown
       Me.Left = Me.oRTF.Left + lP.X
 
       Me.Refresh()
-
-      Me.mDoPositionPending = False
     End If
+
+    Me.mDoPositionPending = False
 
   End Sub
 

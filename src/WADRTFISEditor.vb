@@ -108,9 +108,13 @@ Partial Public Class WADRTFISEditor
     End Sub
 
 
-    Public Shared Function RectifyClipboardXMP() As Boolean
+    ''' <summary>
+    ''' Given a drop's data, checks that in place of the clipboard and hands the checked data back
+    ''' through ioDropData, leaving the clipboard as it is.
+    ''' </summary>
+    Public Shared Function RectifyClipboardXMP(Optional ByRef ioDropData As IDataObject = Nothing) As Boolean
         Try
-            Dim lData As IDataObject = Clipboard.GetDataObject
+            Dim lData As IDataObject = If(ioDropData, Clipboard.GetDataObject)
 
             If lData Is Nothing Then
                 Message.Info(wadconst.WADR3Text.WADText("X57", "Empty Clipboard Data"), wadconst.WADR3Text.WADText("X58", "The data in clipboard is empty."))
@@ -148,7 +152,9 @@ Partial Public Class WADRTFISEditor
             End If
 
             If lText IsNot Nothing Then
-                If lType = DataFormats.UnicodeText Or lType = DataFormats.Text Then
+                If ioDropData IsNot Nothing Then
+                    If lType = DataFormats.UnicodeText Or lType = DataFormats.Text Then ioDropData = New DataObject(DataFormats.UnicodeText, lText)
+                ElseIf lType = DataFormats.UnicodeText Or lType = DataFormats.Text Then
                     ' Replaces the clipboard with the bare string, so the following Paste
                     ' inserts it without formatting.
                     System.Windows.Forms.Clipboard.SetDataObject(lText)
@@ -334,8 +340,8 @@ EXIT_SUB:
             Me.FindForm.AddOwnedForm(mFindReplace)
 
             ' X is the form's left plus this editor's Left and Width plus 30. For example, 100
-            ' + 16 + 256 + 30 = 402. Y is the editor's Top relative to its parent.
-            mFindReplace.SetDesktopLocation(Me.FindForm.Left + Me.Width + Me.Left + 30, Me.Top)
+            ' + 16 + 256 + 30 = 402. Y is the form's top plus the editor's Top.
+            mFindReplace.SetDesktopLocation(Me.FindForm.Left + Me.Width + Me.Left + 30, Me.FindForm.Top + Me.Top)
         End If
 
         mFinder.Mode = iMode
@@ -457,10 +463,11 @@ EXIT_SUB:
 
     'from RichTextbox
     Protected Overrides Sub OnDragDrop(ByVal drgevent As System.Windows.Forms.DragEventArgs)
-        ' The check reads the clipboard, not drgevent.Data; when it returns False the drop is
-        ' ignored and the base handler never runs.
-        If RectifyClipboardXMP() Then
-            MyBase.OnDragDrop(drgevent)
+        ' The check reads drgevent.Data; when it returns False the drop is ignored and the base
+        ' handler never runs, otherwise the base handler gets the checked data.
+        Dim lData As IDataObject = drgevent.Data
+        If RectifyClipboardXMP(lData) Then
+            MyBase.OnDragDrop(New DragEventArgs(lData, drgevent.KeyState, drgevent.X, drgevent.Y, drgevent.AllowedEffect, drgevent.Effect))
         End If
     End Sub
 

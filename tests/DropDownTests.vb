@@ -58,15 +58,17 @@ Public Class DropDownTests
                        Assert.Equal({"background-color", "border-width"}, f.ListTexts())
                        f.Type("bo")
                        Assert.Equal({"border-width"}, f.ListTexts())
-                       ' Wildcards match nothing and a quote is taken literally.
+                       ' Wildcards and brackets match nothing and a quote is taken literally.
                        f.Type("*")
                        Assert.Empty(f.ListTexts())
                        Assert.False(f.DropDown.Visible)
-                       f.Editor.Text = "<html style="""
-                       f.Editor.SelectionStart = f.Editor.TextLength
-                       f.Type("b'")
-                       f.Keys.SimulKeyPress(Keys.Control Or Keys.Space)
-                       Assert.Empty(f.ListTexts())
+                       For Each lTyped As String In {"b'", "%", "["}
+                           f.Editor.Text = "<html style="""
+                           f.Editor.SelectionStart = f.Editor.TextLength
+                           f.Keys.SimulKeyPress(Keys.Control Or Keys.Space)
+                           f.Type(lTyped)
+                           Assert.Empty(f.ListTexts())
+                       Next
                    End Using
                End Sub)
     End Sub

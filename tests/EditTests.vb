@@ -51,6 +51,17 @@ Public Class EditTests
                        Clipboard.SetDataObject(lHtml)
                        Assert.Equal({"Unsuported Clipboard Data"}, MessageBoxesOf(Sub() f.Keys.SimulKeyPress(Keys.Control Or Keys.V)))
                        Assert.Equal({"Unsuported Clipboard Data"}, MessageBoxesOf(Sub() Invoke(f.Editor, "OnDragDrop", New DragEventArgs(lHtml, 0, 0, 0, DragDropEffects.Copy, DragDropEffects.Copy))))
+                       ' A drop is judged by its own data, handed on as plain text, and leaves the clipboard.
+                       Dim lDropped As IDataObject = Nothing
+                       AddHandler f.Editor.DragDrop, Sub(s, e) lDropped = e.Data
+                       Dim lRich As New DataObject
+                       lRich.SetData(DataFormats.Rtf, "{\rtf1 {\b z}}")
+                       lRich.SetData(DataFormats.UnicodeText, "z")
+                       lRich.SetData(DataFormats.Html, "<b>z</b>")
+                       Assert.Empty(MessageBoxesOf(Sub() Invoke(f.Editor, "OnDragDrop", New DragEventArgs(lRich, 0, 0, 0, DragDropEffects.Copy, DragDropEffects.Copy))))
+                       Assert.Equal("z", lDropped.GetData(DataFormats.UnicodeText))
+                       Assert.False(lDropped.GetDataPresent(DataFormats.Rtf))
+                       Assert.True(Clipboard.GetDataObject().GetDataPresent(DataFormats.Html))
                        Clipboard.Clear()
                        Assert.Equal(1, MessageBoxesOf(Sub() f.Editor.ExecutePaste()).Count)
                        Assert.Equal("axb", f.Editor.Text)

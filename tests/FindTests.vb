@@ -33,10 +33,10 @@ Public Class FindTests
                        CType(lDialog.Controls("btnFind"), Button).PerformClick()
                        Assert.Equal(4, f.Editor.SelectionStart)
                        Assert.Equal(3, f.Editor.SelectionLength)
-                       Assert.Equal("Line:0 Pos:5", Status(lDialog))
+                       Assert.Equal("Line:1 Pos:5", Status(lDialog))
                        f.Keys.SimulKeyPress(Keys.F3)
                        Assert.Equal(10, f.Editor.SelectionStart)
-                       Assert.Equal("Line:1 Pos:3", Status(lDialog))
+                       Assert.Equal("Line:2 Pos:3", Status(lDialog))
                        f.Keys.SimulKeyPress(Keys.Shift Or Keys.F3)
                        Assert.Equal(4, f.Editor.SelectionStart)
                        ' The end reached, the next search wraps to the start.
@@ -67,7 +67,8 @@ Public Class FindTests
     <Theory>
     <InlineData("Two", False, False, False, 4)>
     <InlineData("Two", True, False, False, 13)>
-    <InlineData("two", False, True, False, 8)>
+    <InlineData("two", False, True, False, 9)>
+    <InlineData("Two", True, True, False, 13)>
     <InlineData("t[a-z]o", False, False, True, 4)>
     Public Sub TheOptionsChangeWhatMatches(ByVal iSearch As String, ByVal iCase As Boolean, ByVal iWord As Boolean, ByVal iRegex As Boolean, ByVal iFound As Integer)
         UI.Run(Sub()
@@ -104,6 +105,27 @@ Public Class FindTests
                        Assert.StartsWith("RegEx Compilation Error:", Status(lDialog))
                        f.Keys.SimulKeyPress(Keys.F3)
                        Assert.Equal(0, f.Editor.SelectionLength)
+                       ' Replace All with no pattern leaves the editor's checks on.
+                       OpenFind(f, "")
+                       f.Keys.SimulKeyPress(Keys.Control Or Keys.H)
+                       CType(lDialog.Controls("btnReplaceAll"), Button).PerformClick()
+                       Assert.False(f.Editor.ChecksOff)
+                   End Using
+               End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub AFinderOrDialogWithoutASearchStringYetCanBeUsed()
+        UI.Run(Sub()
+                   Using f As New EditorForm("ab ab")
+                       Dim lFinder As New RTFFinder(f.Editor)
+                       lFinder.Mode = RTFFinder.EnumFinderMode.Replace
+                       f.Editor.SelectionStart = 3
+                       lFinder.F3(True)
+                       Assert.Equal(3, f.Editor.SelectionStart)
+                       Using lDialog As New RTFFindReplace()
+                           Assert.Equal("Find String", lDialog.Text)
+                       End Using
                    End Using
                End Sub)
     End Sub

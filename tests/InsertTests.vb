@@ -14,7 +14,7 @@ Public Class InsertTests
     End Sub
 
     <Theory>
-    <InlineData("a value=""", 9, 0, "a value=""true", 9)>
+    <InlineData("a value=""", 9, 0, "a value=""true", 13)>
     <InlineData("<bi:", 4, 0, "<bi:item name="""" >", 15)>
     <InlineData("<html style=""border-width:10px;"">", 13, 0, "<html style=""background-color:10px;"">", 30)>
     <InlineData("<bi:param name=""x"" >", 4, 0, "<bi:item name=""x"" >", 8)>
@@ -59,6 +59,30 @@ Public Class InsertTests
             RemoveHandler WADRTFISEditor.ProvideExtendedValueHelp, lHandler
         End Try
         Assert.Equal({"biwad://param", "biwad://param", "biwad://param"}, lURNs)
+    End Sub
+
+    <Fact>
+    Public Sub AValueHelpRowReplacesTheWordAtTheCaretWhateverItsCompletionHolds()
+        Dim lHandler As WADRTFISEditor.ProvideExtendedValueHelpEventHandler =
+            Sub(iRTF, iArgs)
+                iArgs.ResultValues = {"a"}
+                iArgs.Result = DialogResult.OK
+            End Sub
+        AddHandler WADRTFISEditor.ProvideExtendedValueHelp, lHandler
+        Try
+            UI.Run(Sub()
+                       Dim lData As New dtsIS
+                       lData.HEADMATCH.Rows.Add("##", "V", 1)
+                       lData.ISINSERTS.Rows.Add(1, "V", "biwad://v", "pick", "biwad://v", "$1", "f($1", Nothing, "[a-z]+", "x")
+                       Using f As New EditorForm("##old")
+                           f.Editor.InitDTSIntellisense(lData)
+                           Pick(f, 2, 0)
+                           Assert.Equal("##f(a", f.Editor.Text)
+                       End Using
+                   End Sub)
+        Finally
+            RemoveHandler WADRTFISEditor.ProvideExtendedValueHelp, lHandler
+        End Try
     End Sub
 
     <Fact>

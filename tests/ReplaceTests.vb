@@ -57,13 +57,16 @@ Public Class ReplaceTests
     End Sub
 
     <Theory>
-    <InlineData("x", False, "yy", "a yy b yy", "Replaced 2 occurences")>
-    <InlineData("(\w)x", True, "[$1]", "[a] [b]", "Replaced 2 occurences")>
-    <InlineData("q", False, "yy", "ax bx", "No occurrences found")>
-    Public Sub ReplaceAllReplacesEveryMatch(ByVal iSearch As String, ByVal iRegex As Boolean, ByVal iReplace As String, ByVal iExpected As String, ByVal iStatus As String)
+    <InlineData("a x b x", "x", False, False, "yy", "a yy b yy", "Replaced 2 occurences")>
+    <InlineData("ax bx", "(\w)x", True, False, "[$1]", "[a] [b]", "Replaced 2 occurences")>
+    <InlineData("ax bx", "q", False, False, "yy", "ax bx", "No occurrences found")>
+    <InlineData("xx x", "x", False, False, "yy", "yyyy yy", "Replaced 3 occurences")>
+    <InlineData("x xx x", "x", False, True, "y", "y xx y", "Replaced 2 occurences")>
+    <InlineData("ab", "q*", True, False, "-", "-a-b-", "Replaced 3 occurences")>
+    Public Sub ReplaceAllReplacesEveryMatch(ByVal iText As String, ByVal iSearch As String, ByVal iRegex As Boolean, ByVal iWord As Boolean, ByVal iReplace As String, ByVal iExpected As String, ByVal iStatus As String)
         UI.Run(Sub()
-                   Using f As New EditorForm(If(iRegex, "ax bx", If(iSearch = "q", "ax bx", "a x b x")))
-                       Dim lDialog As RTFFindReplace = FindTests.OpenFind(f, iSearch, iRegex:=iRegex)
+                   Using f As New EditorForm(iText)
+                       Dim lDialog As RTFFindReplace = FindTests.OpenFind(f, iSearch, iWord:=iWord, iRegex:=iRegex)
                        f.Keys.SimulKeyPress(Keys.Control Or Keys.H)
                        FindTests.SetBox(lDialog, "chkREGExRepl", iRegex)
                        FindTests.SetBox(lDialog, "txtReplace", iReplace)
