@@ -193,9 +193,6 @@ Public Class WADISDropDown
     End If
     lCompletedString = GetCompletedReplacement(CType(CType(SelectedItem, DataRowView).Row, dtsIS.ISINSERTSRow))
     If lCompletedString = "<|>#-##-CANCEL-##-##<|>" Then Return
-    If lCompletedString Is Nothing Then
-      lCompletedString = CType(CType(SelectedItem, DataRowView).Row, dtsIS.ISINSERTSRow).QUICKMATCH
-    End If
 
     ' The text after the cursor is matched by the row's QUICKMATCH, never by the completion.
     Dim lMR As Regex = New Regex(CType(CType(SelectedItem, DataRowView).Row, dtsIS.ISINSERTSRow).QUICKMATCH)
@@ -241,7 +238,8 @@ Public Class WADISDropDown
 
   Private Sub Tab_Insert()
 
-    Tab_InsertSimple(Me.oCurrentPickString, Me.oCurrentPickString.Length)
+    Dim lPickString As String = Me.oCurrentPickString
+    Tab_InsertSimple(lPickString, lPickString.Length)
 
   End Sub
 
