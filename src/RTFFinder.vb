@@ -155,11 +155,11 @@ Public Class RTFFinder
 				mSearchRE = Regex.Escape(mSearch)
 			End If
 		End If
-		' The value 1 is RegexOptions.IgnoreCase. RightToLeft is added only for backward searches.
+		' RightToLeft is added only for backward searches.
 		If mMatchCase Then
-			mREOpt = CType(0 + CInt(IIf(iRTL, RegexOptions.RightToLeft, 0)), RegexOptions)
+			mREOpt = If(iRTL, RegexOptions.RightToLeft, RegexOptions.None)
 		Else
-			mREOpt = CType(1 + CInt(IIf(iRTL, RegexOptions.RightToLeft, 0)), RegexOptions)
+			mREOpt = RegexOptions.IgnoreCase Or If(iRTL, RegexOptions.RightToLeft, RegexOptions.None)
 		End If
 		Try
 			Return New Regex(mSearchRE, mREOpt)
@@ -403,9 +403,8 @@ Public Class RTFFinder
 	Private Function ContructReplaceString() As String
 		Dim vReplace As String
 		If mRegExReplace Then
-			Dim vS As String = RTF.Text
 			' A replacement that cannot be built leaves the text as it is, so the match is kept.
-			Dim vCS As String = vS
+			Dim vCS As String = RTF.Text
 			Try
 				' This replaces only the first match at or after mMatch.Index, and runs over the
 				' whole text so the pattern sees the same surrounding text as the found match.
