@@ -284,7 +284,7 @@ Partial Public Class RTFFindReplace
     End Sub
 
 
-    Private Sub Button1_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnClose.Click
+    Private Sub btnClose_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnClose.Click
         ' Hides instead of disposing, for the same reason as the Closing handler.
         Me.Visible = False
     End Sub

@@ -656,7 +656,7 @@ Public Class WADISDropDown
     ' and cursor 15, this is Substring(12, 3).
     oCurrentFilterHeadString = Me.oRTF.Text.Substring(Me.oCurrentStartPos + Me.oCurrentPrefix.Length, Me.oRTF.SelectionStart - Me.oCurrentStartPos - Me.oCurrentPrefix.Length)
 
-    Dim lOldFUrther As String = Nothing
+    Dim lOldFilterString As String = Nothing
 
     Dim i As Integer
 
@@ -664,7 +664,7 @@ Public Class WADISDropDown
     ' filter changes.
     For i = 0 To Items.Count - 1
       If Me.GetSelected(i) Then
-        lOldFUrther = CType(CType(Items(i), DataRowView).Item("FILTERSTRING"), String)
+        lOldFilterString = CType(CType(Items(i), DataRowView).Item("FILTERSTRING"), String)
       End If
     Next
 
@@ -694,7 +694,7 @@ Public Class WADISDropDown
     SelectedIndex = -1
 
     For i = 0 To Items.Count - 1
-      If Not lOldFUrther Is Nothing AndAlso lOldFUrther = CType(CType(Items(i), DataRowView).Row, dtsIS.ISINSERTSRow).FILTERSTRING Then
+      If Not lOldFilterString Is Nothing AndAlso lOldFilterString = CType(CType(Items(i), DataRowView).Row, dtsIS.ISINSERTSRow).FILTERSTRING Then
         Me.SetSelected(i, True)
         Me.SelectedIndex = i
       End If

@@ -49,21 +49,21 @@ Public Class WADRTFTextPosPanel
     End Sub
 
     Private Sub mTimer_Tick(ByVal sender As Object, ByVal e As System.EventArgs) Handles mTimer.Tick
-        ' Locals shadow the fields so that text and position are read together under the lock and
-        ' come from the same SetPos call.
-        Dim mText As String
-        Dim mAbsPos As Integer
+        ' Text and position are read together under the lock, so they come from the same SetPos
+        ' call.
+        Dim lText As String
+        Dim lAbsPos As Integer
         SyncLock mTimer
             mTimer.Stop()
-            mText = Me.mText
-            mAbsPos = Me.mAbsPos
+            lText = mText
+            lAbsPos = mAbsPos
         End SyncLock
 
         Dim lLineNum As Integer
         Dim lColNum As Integer
 
         ' When the conversion fails, the panel keeps its previous text.
-        If com.sap.bi.et.common.BExTextServices.Index2LinePos(mText, mAbsPos, lLineNum, lColNum) Then
+        If com.sap.bi.et.common.BExTextServices.Index2LinePos(lText, lAbsPos, lLineNum, lColNum) Then
             ' The displayed column ends up equal to lColNum, because SetPanelText adds the 1 back.
             mColPos = lColNum - 1
             mLineNum = lLineNum + 1 '1-based.
