@@ -94,7 +94,6 @@ Public Class WADISDropDown
     eNSPrefix = "com.sap.bi.et.wad.rtfis.re"
 
     Dim copyOut(DtsIS1.HEADMATCH.Rows.Count - 1) As System.Text.RegularExpressions.RegexCompilationInfo
-    Dim RCI As RegexCompilationInfo
     Dim HeadMatchText As String
     Dim i As Integer = 0
     For Each head As dtsIS.HEADMATCHRow In DtsIS1.HEADMATCH.Rows
@@ -105,8 +104,7 @@ Public Class WADISDropDown
       Dim IsRE As New System.Text.RegularExpressions.Regex(HeadMatchText) 'ISExpr
 
       'public RegexCompilationInfo( pattern,  options,  name,  nspace,  ispublic)
-      RCI = New System.Text.RegularExpressions.RegexCompilationInfo(HeadMatchText, System.Text.RegularExpressions.RegexOptions.None, eREClassName & i.ToString, eNSPrefix, True)
-      copyOut(i) = RCI
+      copyOut(i) = New System.Text.RegularExpressions.RegexCompilationInfo(HeadMatchText, System.Text.RegularExpressions.RegexOptions.None, eREClassName & i.ToString, eNSPrefix, True)
       i = i + 1
     Next
 

@@ -3,10 +3,9 @@ Friend Class WADRTFIsRegExLoader
     ''' Each call creates new Regex instances, so every caller gets its own array.
     ''' </summary>
     Public Shared Function WADTextTabberRE() As System.Text.RegularExpressions.Regex()
-        ' The length must match the assignments below: a larger count leaves trailing Nothing
-        ' slots, and a smaller one throws IndexOutOfRangeException. The array is a Regex array at
-        ' runtime, so the implicit conversion on Return succeeds.
-        Dim r As Array = Array.CreateInstance(GetType(System.Text.RegularExpressions.Regex), 13)
+        ' The upper bound must match the assignments below: a larger one leaves trailing Nothing
+        ' slots, and a smaller one throws IndexOutOfRangeException.
+        Dim r(12) As System.Text.RegularExpressions.Regex
         r(0) = New com.sap.bi.et.wad.rtfis.re.WADTextTabberRE0()
         r(1) = New com.sap.bi.et.wad.rtfis.re.WADTextTabberRE1()
         r(2) = New com.sap.bi.et.wad.rtfis.re.WADTextTabberRE2()
@@ -25,7 +24,7 @@ Friend Class WADRTFIsRegExLoader
 
     Public Shared Function WADISHeadMatchRE() As System.Text.RegularExpressions.Regex()
         ' The same rule applies here with 11 slots, and slot n holds the class ending in n.
-        Dim r As Array = Array.CreateInstance(GetType(System.Text.RegularExpressions.Regex), 11)
+        Dim r(10) As System.Text.RegularExpressions.Regex
         r(0) = New com.sap.bi.et.wad.rtfis.re.WADISHeadMatchRE0()
         r(1) = New com.sap.bi.et.wad.rtfis.re.WADISHeadMatchRE1()
         r(2) = New com.sap.bi.et.wad.rtfis.re.WADISHeadMatchRE2()

@@ -38,7 +38,6 @@ Public Class WADTextTabber
         If lFindStartPos >= 0 Then
             For Each lRE As Regex In ArrayTextTabberRE
                 Try
-                    Dim lLookIn As String = RTF.Text.Substring(lFindStartPos)
                     Dim lMatch As Match = lRE.Match(RTF.Text, lFindStartPos)
 
                     ' Only matches starting at or before the caret are examined, and only those
