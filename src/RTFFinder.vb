@@ -379,7 +379,7 @@ Public Class RTFFinder
 
 				noReplacements += 1
 
-				mMatch = mRegEX.Match(RTF.Text, Math.Min(iCycle + CInt(IIf(mMatch.Length = 0, 1, 0)), RTF.Text.Length))
+				mMatch = mRegEX.Match(RTF.Text, Math.Min(iCycle + If(mMatch.Length = 0, 1, 0), RTF.Text.Length))
 			End While
 			If noReplacements = 0 Then
 				RaiseEvent FindStateChanged(EnumFindState.NotFound, RTFFindReplace.WADText("F18", "No occurrences found"), Nothing)
